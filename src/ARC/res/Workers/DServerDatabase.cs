@@ -1,0 +1,105 @@
+using Discord;
+using Discord.WebSocket;
+using System;
+using System.Linq;
+using System.Threading;
+using System.Threading.Tasks;
+
+namespace ARC.res.Workers {
+    /// <summary>
+    /// Discord bot client that reads the newest message from one text channel in one server. The
+    /// token and both ids are fixed at construction; SetTargetDatabase can repoint the ids later.
+    /// </summary>
+    public class DServerDatabase {
+
+        protected ulong _referencedTargetServerId, _referencedUpdatesChannel;
+        protected string _clientToken;
+        protected bool _init;
+
+        public DiscordSocketClient DiscordClient { get => _client; }
+
+        public void SetTargetDatabase(ulong updChannelId, ulong updGuildId) {
+            _referencedTargetServerId = updGuildId;
+            _referencedUpdatesChannel = updChannelId;
+        }
+
+        protected DiscordSocketClient _client = null;
+        public DServerDatabase(string botToken, ulong targetServerId, ulong updateChannel) {
+            // create bot
+            _client = new DiscordSocketClient();
+            // start bot
+            Task.Run(async () => {
+                Thread.Sleep(5);
+                _client.Log += _cli_Log;
+                await _client.LoginAsync(TokenType.Bot, botToken);
+                await _client.StartAsync();
+                return Task.CompletedTask;
+            });
+            _clientToken = botToken;
+            _referencedUpdatesChannel = updateChannel;
+            _referencedTargetServerId = targetServerId;
+            _init = true;
+            // Ready may already have fired by the time this handler is attached, in which case
+            // Ready is never raised here.
+            _client.Ready += _client_Ready;
+        }
+
+        private Task _cli_Log(LogMessage arg) {
+            Console.WriteLine(arg.Message);
+            return Task.CompletedTask;
+        }
+
+        /// <summary>
+        /// Returns the clean content of the latest message, or an empty string when the channel is
+        /// missing, empty or the object was not initialised.
+        /// </summary>
+        public async Task<string> FetchUpdates() {
+            if (_init) {
+                // GetGuild reads the client's cache, so this depends on the client having reached
+                // Ready.
+                var guild = _client.GetGuild(_referencedTargetServerId);
+                var uch = guild.GetChannel(_referencedUpdatesChannel);
+                if (uch != null) {
+                    if (uch.GetChannelType() == ChannelType.Text) {
+                        var mch = (uch as IMessageChannel);
+                        // Asking for a limit of one message yields only the newest message.
+                        var upd = await mch.GetMessagesAsync(1).FlattenAsync();
+                        var data = upd.FirstOrDefault();
+                        if (data != null) {
+                            return data.CleanContent;
+                        } else {
+                            return string.Empty;
+                        }
+                    } else {
+                        // A non-text channel falls through to the final empty return once the
+                        // debugger break passes.
+                        System.Diagnostics.Debugger.Break();
+                    }
+                } else {
+                    System.Diagnostics.Debug.WriteLine("Canal no encontrado.");
+                    return string.Empty;
+                }
+            }
+            return string.Empty;
+        }
+
+        public event EventHandler Ready;
+
+        private Task _client_Ready() {
+            Ready?.Invoke(this, null);
+            System.Diagnostics.Debug.WriteLine("Client Initialized.");
+            return Task.CompletedTask;
+        }
+
+        /// <summary>
+        /// The logout and stop tasks are not awaited, so Dispose runs while they may still be
+        /// pending.
+        /// </summary>
+        ~DServerDatabase() {
+            _client?.LogoutAsync();
+            _client?.StopAsync();
+            _client?.Dispose();
+        }
+
+    }
+}
