@@ -73,5 +73,8 @@ Public Class ScreenTests
         Assert.False(b.IsDisabled("TXTBrID"))
         Assert.True(b.IsDisabled("TTDProposaldt_TEXT"))
         Assert.Contains("objTB.Build(", b.Html)
+        b.Answer("")
+        Assert.Contains("objTB.Build(", b.Html)
+        Assert.False(b.IsDisabled("TXTBrID"))
     End Sub
 End Class

@@ -112,6 +112,26 @@ Public Class Browser
         Fields("TXTAcctID") = Account
     End Sub
 
+    ''' <summary>Adds and confirms a record as the signed-in user; the saved message is answered.</summary>
+    Public Sub AddRecord(ByVal Account As String, ByVal Waiver As String, Optional ByVal Remarks As String = "")
+        SetKeys("B001", "P01", Account)
+        Toolbar("N")
+        Fields("TTDProposaldt_TEXT") = "01/12/2026"
+        Fields("CBOOTSStatus") = "P"
+        Fields("TTNWaiverAmt") = Waiver
+        Fields("MULRemarks") = Remarks
+        Toolbar("C")
+        Assert.Equal("Record saved", Message)
+        Answer("")
+    End Sub
+
+    ''' <summary>Cancel, then the keys and an action.</summary>
+    Public Sub Fetch(ByVal Account As String, ByVal Letter As String)
+        Toolbar("Z")
+        SetKeys("B001", "P01", Account)
+        Toolbar(Letter)
+    End Sub
+
     ''' <summary>The text of the message box the page opened, or "".</summary>
     Public ReadOnly Property Message As String
         Get
@@ -143,9 +163,10 @@ Public Class Browser
             Fields(Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value) = HttpUtility.HtmlDecode(m.Groups(2).Value).TrimStart(vbCr, vbLf)
         Next
         For Each m As Match In Regex.Matches(Html, "<select([^>]*)>(.*?)</select>", RegexOptions.Singleline)
-            Dim Selected As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""|<option value=""([^""]*)""")
+            Dim Selected As Match = Regex.Match(m.Groups(2).Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not Selected.Success Then Selected = Regex.Match(m.Groups(2).Value, "<option value=""([^""]*)""")
             If m.Groups(1).Value.Contains("disabled=""disabled""") Or Not Selected.Success Then Continue For
-            Fields(Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value) = HttpUtility.HtmlDecode(Selected.Groups(1).Value & Selected.Groups(2).Value)
+            Fields(Regex.Match(m.Groups(1).Value, "name=""([^""]*)""").Groups(1).Value) = HttpUtility.HtmlDecode(Selected.Groups(1).Value)
         Next
     End Sub
 End Class
