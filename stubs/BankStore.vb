@@ -57,6 +57,11 @@ Namespace WELNONO.DAL_WELNONO
             Return "<ERRMSG><" & Kind & "><MSGVALUE>" & SecurityElement.Escape(Text) & "</MSGVALUE></" & Kind & "></ERRMSG>"
         End Function
 
+        ''' <summary>The URL that opens the screen of a Menus row, with ACR, MID, SCR, MPT and SCRTYP.</summary>
+        Public Function ScreenUrl(ByVal Menu As DataRow) As String
+            Return Menu("link") & "?ACR=" & Menu("AccessRights") & "&MID=" & Menu("MId") & "&SCR=" & Menu("ScrId") & "&MPT=" & HttpUtility.UrlEncode(Menu("MenuPath")) & "&SCRTYP=" & Menu("ScrType")
+        End Function
+
         ''' <summary>A DataSet of one table with the given columns, filled from the rows.</summary>
         Public Function MenuSet(ByVal Rows As IEnumerable(Of DataRow)) As DataSet
             Dim ds As New DataSet

@@ -2,7 +2,6 @@
 ' services): every answer is computed from the tables of BankStore and the request.
 Imports System.Collections.Generic
 Imports System.Linq
-Imports System.Web
 Imports WELNONO.DAL_WELNONO
 
 Namespace SAM
@@ -49,7 +48,7 @@ Namespace WELNONOFRW.FRW.TTDeveloper
             Values.Add(If(Parts.Length > 1, Parts(1), ""), "Mode")
             Values.Add(String.Join(FnGetDelimiter("GetIt"), Parts.Skip(2)), "KeyFields")
             Values.Add(Parts.Length, "SplitLength")
-            Values.Add(Menu("link") & "?ACR=" & Menu("AccessRights") & "&MID=" & Menu("MId") & "&SCR=" & Menu("ScrId") & "&MPT=" & HttpUtility.UrlEncode(Menu("MenuPath")) & "&SCRTYP=" & Menu("ScrType"), "PageType")
+            Values.Add(ScreenUrl(Menu), "PageType")
             Return Values
         End Function
 

@@ -33,7 +33,7 @@ Namespace WELNONO.DAL_WELNONO
                 Html.Append("<p id=""user"">" & HttpUtility.HtmlEncode(Session("evUsrId") & " [" & Session("evJobRole") & "]") & "</p><ul>")
                 For Each Menu As DataRow In Data.Tables("Menus").Rows
                     If Menu("ScrId") <> "" AndAlso Not IsNothing(Find("Rights", "JobRole", Session("evJobRole"), "ScrId", Menu("ScrId"))) Then
-                        Dim Link As String = Menu("link") & "?ACR=" & Menu("AccessRights") & "&MID=" & Menu("MId") & "&SCR=" & Menu("ScrId") & "&MPT=" & HttpUtility.UrlEncode(Menu("MenuPath")) & "&SCRTYP=" & Menu("ScrType")
+                        Dim Link As String = ScreenUrl(Menu)
                         Html.Append("<li><a href=""" & HttpUtility.HtmlAttributeEncode(Link) & """>" & HttpUtility.HtmlEncode(Menu("MenuPath")) & "</a></li>")
                     End If
                 Next
