@@ -61,7 +61,7 @@ namespace ARC {
         /// Every activity handler calls this, so the shown elapsed time restarts with each change.
         /// </summary>
         static DiscordRPC.RichPresence RestartRpcStartTime() =>
-            RichPresence.Client.UpdateStartTime(DateTime.Now + new TimeSpan(4, 0, 0));
+            RichPresence.Client.UpdateStartTime(DateTime.UtcNow);
 
         static void SetHandlers() {
             RichPresence = new Rpc();

@@ -64,6 +64,8 @@ namespace ARC.Tests
             Assert.Equal(size + .3f, box.Font.SizeInPoints, 2);
             Get<Button>(editor, "ButtonZoomM").PerformClick();
             Assert.Equal(size, box.Font.SizeInPoints, 2);
+            for (int i = 0; i < 40; i++) Get<Button>(editor, "ButtonZoomM").PerformClick();
+            Assert.InRange(box.Font.SizeInPoints, .01f, .3f);
 
             string changed = null;
             editor.OnTextValueChanged += (s, t) => changed = t;

@@ -31,6 +31,7 @@ namespace ARC.res.TEXT {
       int[] cond = txt.Find(check);
       Thread t = new Thread(() => {
         try {
+          int done = 0;
           foreach (var index in cond) {
             string objSub = txt.Substring(index);
             // The highlight runs to the next space, so it spans the rest of the word, which can be
@@ -45,7 +46,8 @@ namespace ARC.res.TEXT {
               // Moving the selection to one character keeps the last match from staying selected.
               InputTextBox.Select(0, 1);
             });
-            FuiEditor.MainThread.Invoke(gui, () => gui.Refresh(index, cond.Length, "Please wait.", string.Format("Finding matches... {0}/{1}", index, cond.Length)));
+            done++;
+            FuiEditor.MainThread.Invoke(gui, () => gui.Refresh(done, cond.Length, "Please wait.", string.Format("Finding matches... {0}/{1}", done, cond.Length)));
           }
         } catch (Exception x) {
           MessageBox.Show(x.ToInfo(), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -65,10 +67,12 @@ namespace ARC.res.TEXT {
     private string SetText(string text) => InputTextBox.Text = text;
     private void PlusFont(decimal plus) {
       Font f = GetFont();
-      // The step is added in points, so at 8.25pt a 0.3 increment gives 8.55pt. A negative step
-      // can take the size to zero or below.
+      // The step is added in points, so at 8.25pt a 0.3 increment gives 8.55pt. A step that
+      // would take the size to zero or below leaves the font as it is.
       float tt = f.SizeInPoints + (float)plus;
+      if (tt <= 0) return;
       InputTextBox.Font = new Font(f.FontFamily, tt, f.Style);
+      f.Dispose();
     }
     private void ButtonZoom_Click(object sender, EventArgs e) {
       PlusFont(FontChangeIncrement);

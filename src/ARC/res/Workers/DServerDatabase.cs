@@ -28,17 +28,23 @@ namespace ARC.res.Workers {
             // create bot
             _client = new DiscordSocketClient();
             // start bot
+            // The object counts as initialised only once login and start succeed; a failure is
+            // written to the console and leaves it uninitialised.
             Task.Run(async () => {
                 Thread.Sleep(5);
                 _client.Log += _cli_Log;
-                await _client.LoginAsync(TokenType.Bot, botToken);
-                await _client.StartAsync();
+                try {
+                    await _client.LoginAsync(TokenType.Bot, botToken);
+                    await _client.StartAsync();
+                    _init = true;
+                } catch (Exception x) {
+                    Console.WriteLine(x.Message);
+                }
                 return Task.CompletedTask;
             });
             _clientToken = botToken;
             _referencedUpdatesChannel = updateChannel;
             _referencedTargetServerId = targetServerId;
-            _init = true;
             // Ready may already have fired by the time this handler is attached, in which case
             // Ready is never raised here.
             _client.Ready += _client_Ready;
@@ -55,10 +61,10 @@ namespace ARC.res.Workers {
         /// </summary>
         public async Task<string> FetchUpdates() {
             if (_init) {
-                // GetGuild reads the client's cache, so this depends on the client having reached
-                // Ready.
+                // GetGuild reads the client's cache, so it gives null before the client has
+                // reached Ready or for an unknown server, and the channel is then missing.
                 var guild = _client.GetGuild(_referencedTargetServerId);
-                var uch = guild.GetChannel(_referencedUpdatesChannel);
+                var uch = guild?.GetChannel(_referencedUpdatesChannel);
                 if (uch != null) {
                     if (uch.GetChannelType() == ChannelType.Text) {
                         var mch = (uch as IMessageChannel);
@@ -71,9 +77,9 @@ namespace ARC.res.Workers {
                             return string.Empty;
                         }
                     } else {
-                        // A non-text channel falls through to the final empty return once the
-                        // debugger break passes.
-                        System.Diagnostics.Debugger.Break();
+                        // A non-text channel falls through to the final empty return; it breaks
+                        // only into an attached debugger.
+                        if (System.Diagnostics.Debugger.IsAttached) System.Diagnostics.Debugger.Break();
                     }
                 } else {
                     System.Diagnostics.Debug.WriteLine("Canal no encontrado.");
@@ -92,12 +98,11 @@ namespace ARC.res.Workers {
         }
 
         /// <summary>
-        /// The logout and stop tasks are not awaited, so Dispose runs while they may still be
-        /// pending.
+        /// Logout and stop are waited for, so Dispose runs once the connection is shut down.
         /// </summary>
         ~DServerDatabase() {
-            _client?.LogoutAsync();
-            _client?.StopAsync();
+            _client?.LogoutAsync().Wait();
+            _client?.StopAsync().Wait();
             _client?.Dispose();
         }
 
