@@ -2,6 +2,7 @@
 ' from the data file that the web.config setting StubDataFile names.
 Imports System.Configuration
 Imports System.IO
+Imports System.Linq
 Imports System.Security
 Imports System.Web
 
@@ -62,15 +63,19 @@ Namespace WELNONO.DAL_WELNONO
             Return Menu("link") & "?ACR=" & Menu("AccessRights") & "&MID=" & Menu("MId") & "&SCR=" & Menu("ScrId") & "&MPT=" & HttpUtility.UrlEncode(Menu("MenuPath")) & "&SCRTYP=" & Menu("ScrType")
         End Function
 
-        ''' <summary>A DataSet of one table with the given columns, filled from the rows.</summary>
+        ''' <summary>
+        ''' A DataSet of one table with the given columns, filled from the rows; an empty column comes
+        ''' back as null, as a database that stores empty text as null answers.
+        ''' </summary>
         Public Function MenuSet(ByVal Rows As IEnumerable(Of DataRow)) As DataSet
             Dim ds As New DataSet
             Dim Table As DataTable = ds.Tables.Add("Table")
-            For Each Name As String In {"MId", "ScrId", "MenuPath", "AccessRights", "link", "MnuType"}
+            Dim Names() As String = {"MId", "ScrId", "MenuPath", "AccessRights", "link", "MnuType"}
+            For Each Name As String In Names
                 Table.Columns.Add(Name)
             Next
             For Each Row As DataRow In Rows
-                Table.Rows.Add(Row("MId"), Row("ScrId"), Row("MenuPath"), Row("AccessRights"), Row("link"), Row("MnuType"))
+                Table.Rows.Add(Names.Select(Function(Name) If(Row(Name) = "", DBNull.Value, Row(Name))).ToArray())
             Next
             Return ds
         End Function

@@ -294,6 +294,8 @@ Partial Public Class UL_OTSDetail_Add
         Dim strCtrlName As String
         Try
             Dim strXPath As String
+            ' Each Name is the screen id, a separator and the control name, e.g. "S1_ROI".
+            strCtrlName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             intMaxRefDs = DView.Count - 1
             For i = 0 To intMaxRefDs
                 strXPath = "DETAIL/Table[PageCtlName='" & Mid(DView(i)("Name"), strCtrlName.Length + 2) & "']" & "/PageCtlName"
@@ -418,7 +420,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub ProcAsgnValToCaptn(ByRef xmlDoc As XmlDocument)
         Try
             Dim strScrId As String
-            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
             ' Each caption gets a default text, a control key and a resource key made of the
             ' screen id and control key, e.g. screen "S1" reads "S1_ROI".
             LTXTPGCaption.Text = FnAsgnCaptn(xmlDoc, "OTS Details", "PGCaption", objTdll.FNReadResource(strScrId & "_PGCaption", strlang, "CAPTION"))

@@ -383,11 +383,11 @@ Partial Public Class UL_OTSDetail_Add
                         TXTAcctID.Text = arrKeyWords(5).ToString
                 End Select
             Next
-            If arrKeyWords.Length > 1 Then
+            If arrKeyWords.Length > 2 Then
                 Select Case arrKeyWords(2)
                     ' Action "C" keeps "C" in ToolTxt but drives the toolbar as "M". An empty
-                    ' action becomes "Z". A string with no separator sets ToolTxt to "Z" and fires
-                    ' no toolbar action.
+                    ' action becomes "Z". A string with fewer than two separators sets ToolTxt to
+                    ' "Z" and fires no toolbar action.
                     Case "C"
                         ToolTxt.Value = arrKeyWords(2)
                         FnToolbarActions("M", True)

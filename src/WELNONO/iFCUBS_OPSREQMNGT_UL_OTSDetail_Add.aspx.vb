@@ -134,15 +134,15 @@ Partial Public Class UL_OTSDetail_Add
         Dim StrScript As String
         Try
             DsMnuDetl = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If DsMnuDetl.Tables.Count > 0 Then
+            If DsMnuDetl.Tables.Count > 0 AndAlso DsMnuDetl.Tables(0).Rows.Count > 0 Then
                 With DsMnuDetl.Tables(0).Rows(0)
                     MnuPath = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
-                    StrMnuName = FnChkDBNull(.Item("link").Trim, "String")
-                    strMenutype = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
+                    StrMnuName = FnChkDBNull(.Item("link"), "String")
+                    strMenutype = FnChkDBNull(.Item("MnuType"), "String")
                     If strMenutype = "M" Then
                         StrMnuPath = StrMnuName
                     Else
@@ -166,15 +166,15 @@ Partial Public Class UL_OTSDetail_Add
         Dim StrScript As String
         Try
             DsMnuDetl = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
-            If DsMnuDetl.Tables.Count > 0 Then
+            If DsMnuDetl.Tables.Count > 0 AndAlso DsMnuDetl.Tables(0).Rows.Count > 0 Then
                 With DsMnuDetl.Tables(0).Rows(0)
                     MnuPath = HdnPageQryStrVal.Value
-                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath").Trim, "String") + "|"
-                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights").Trim, "String")
-                    StrMnuName = FnChkDBNull(.Item("link").Trim, "String")
-                    strMenutype = FnChkDBNull(.Item("MnuType").Trim, "String")
+                    HdnPageQryStrVal.Value = FnChkDBNull(.Item("MId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("ScrId"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("MenuPath"), "String") + "|"
+                    HdnPageQryStrVal.Value += FnChkDBNull(.Item("AccessRights"), "String")
+                    StrMnuName = FnChkDBNull(.Item("link"), "String")
+                    strMenutype = FnChkDBNull(.Item("MnuType"), "String")
                     If strMenutype = "M" Then
                         StrMnuPath = StrMnuName
                     Else

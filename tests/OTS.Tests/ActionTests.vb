@@ -224,6 +224,11 @@ Public Class ActionTests
         Assert.DoesNotContain("id=""BtnClose""", Child.Html)
         Child.Post("BtnParent")
         Assert.Contains("FnLinkUp('/UI_login.aspx')", Child.Html)
+        Dim Top As New Browser(Site, "MAKER1")
+        Top.Open("/WELNONO/UL_OTSDetail_Add.aspx?ACR=FVDNMZCARLPHGUE&MID=M00&SCR=OTSD01&MPT=Main&CHILD=YES")
+        Top.Post("BtnParent")
+        Assert.DoesNotContain("<SCRIPT language='javascript'>FnLinkUp(", Top.Html)
+        Assert.DoesNotContain("<title>Error</title>", Top.Html)
     End Sub
 
     <Fact>
