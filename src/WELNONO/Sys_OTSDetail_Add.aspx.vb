@@ -216,7 +216,7 @@ Partial Public Class UL_OTSDetail_Add
             Dim strcode As String
             Dim StrPageName As String
             'Do not Add Code in this event , as this event & page will be invoked twice( due to Response.Redirect)
-            StrPageName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            StrPageName = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             If Not IsPostBack Then
                 ' Parent toolbar keys are cleared only after Page_Load has consumed them, so a
                 ' later first load does not replay the parent's action.

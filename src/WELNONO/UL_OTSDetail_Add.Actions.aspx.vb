@@ -40,7 +40,7 @@ Partial Public Class UL_OTSDetail_Add
             ViewState("ClrNonKeyFlds") = True
             ViewState("FocusToCtrl") = Nothing
             ' The session key is the screen id (hidden value part 2) followed by "PrntTlBarAXN".
-            Session(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "PrntTlBarAXN") = Nothing
+            Session(FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) & "PrntTlBarAXN") = Nothing
             ViewState("OMTaskGroup") = Nothing
             FnChangeColValues("evTaskName", "", False)
             FnClearCtls()
@@ -155,8 +155,8 @@ Partial Public Class UL_OTSDetail_Add
 
             ' Hidden value parts 1 to 4 are menu id, screen, main purpose and ACR id, and they are
             ' passed on in the redirect query string.
-            strMnuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            strSymFun = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strMnuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
+            strSymFun = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             StrSymMainPurp = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             StrSymAcrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
 
@@ -295,7 +295,7 @@ Partial Public Class UL_OTSDetail_Add
         Try
             Dim strXPath As String
             ' Each Name is the screen id, a separator and the control name, e.g. "S1_ROI".
-            strCtrlName = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strCtrlName = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             intMaxRefDs = DView.Count - 1
             For i = 0 To intMaxRefDs
                 strXPath = "DETAIL/Table[PageCtlName='" & Mid(DView(i)("Name"), strCtrlName.Length + 2) & "']" & "/PageCtlName"
@@ -328,13 +328,13 @@ Partial Public Class UL_OTSDetail_Add
             If Request.QueryString("MID") <> "" Then
                 StrMenuId = Request.QueryString("MID")
             Else
-                StrMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
+                StrMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
             End If
 
             objSqlDs = New DataSet
             ' The first argument joins user id, screen id, today's date, two spaces and the time
             ' of day.
-            objSqlDs = ObjOmMgr.FnGetChildMnuDetl(Session("evUsrId") + FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Format(Date.Now.Date, Global_asax.DateFormat) + "  " + Now.TimeOfDay.ToString, StrToolTxt, Session("evUsrId"), StrMenuId, Session("evJobRole"))
+            objSqlDs = ObjOmMgr.FnGetChildMnuDetl(Session("evUsrId") + FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) + Format(Date.Now.Date, Global_asax.DateFormat) + "  " + Now.TimeOfDay.ToString, StrToolTxt, Session("evUsrId"), StrMenuId, Session("evJobRole"))
 
             objSqlDs.DataSetName = "menubars"
 
@@ -420,7 +420,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub ProcAsgnValToCaptn(ByRef xmlDoc As XmlDocument)
         Try
             Dim strScrId As String
-            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             ' Each caption gets a default text, a control key and a resource key made of the
             ' screen id and control key, e.g. screen "S1" reads "S1_ROI".
             LTXTPGCaption.Text = FnAsgnCaptn(xmlDoc, "OTS Details", "PGCaption", objTdll.FNReadResource(strScrId & "_PGCaption", strlang, "CAPTION"))

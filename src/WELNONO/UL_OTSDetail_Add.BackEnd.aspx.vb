@@ -94,7 +94,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Function FnGetItAction()
         Dim HdnValue As String
         Try
-            HdnValue = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            HdnValue = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             If Not Session(HdnValue & "PrntTlBarAXN") Is Nothing Then
                 If Not Session(HdnValue & "CALLED") Is Nothing Then
                     ' The operation tag is set before the key fields are loaded, because

@@ -24,12 +24,12 @@ Partial Public Class UL_OTSDetail_Add
             If Request.QueryString.Item("MID") <> "" Then
                 HdnPageQryStrVal.Value = Request.QueryString.Item("MID") & "|"
             Else
-                HdnPageQryStrVal.Value = FnRetPageHdnVal(strScrArr, 1) & "|"
+                HdnPageQryStrVal.Value = FnRetPageHdnVal(strScrArr, TTENUM.HdnPageQryStrVal.PageName) & "|"
             End If
             If Request.QueryString.Item("SCR") <> "" Then
                 HdnPageQryStrVal.Value &= Request.QueryString.Item("SCR") & "|"
             Else
-                HdnPageQryStrVal.Value &= FnRetPageHdnVal(strScrArr, 2) & "|"
+                HdnPageQryStrVal.Value &= FnRetPageHdnVal(strScrArr, TTENUM.HdnPageQryStrVal.PageID) & "|"
             End If
             If Request.QueryString.Item("MPT") <> "" Then
                 HdnPageQryStrVal.Value &= Request.QueryString.Item("MPT") & "|"
@@ -80,8 +80,8 @@ Partial Public Class UL_OTSDetail_Add
     Private Function FnGHUToolBarAction(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
         Try
             Dim strAccRights, strMode, strMenuPath, strScrArr, strScrName As String
-            strMode = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1)
-            strScrName = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 2)
+            strMode = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
+            strScrName = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             strMenuPath = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 3)
             strAccRights = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 4)
             ' Only "G", "H" and "U" do anything. Any other toolbar value leaves the page as it is.
@@ -89,7 +89,7 @@ Partial Public Class UL_OTSDetail_Add
                 ' The audit entry is written only when this is not called from the message flow.
                 If Not blnFrmShowMsg Then
                     'Call to audit for Get Draft.
-                    objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetDraft")
+                    objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "GetDraft")
                 End If
                 ' In "V" mode the action is not run here. The page redirects to the add page with
                 ' the same menu values, and the "CALLED" session entry tells that page which
@@ -126,7 +126,7 @@ Partial Public Class UL_OTSDetail_Add
             ElseIf ToolTxt.Value.Trim = "H" Then
                 If Not blnFrmShowMsg Then
                     'Call to audit for History.
-                    objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "History")
+                    objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "History")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
                     Session.Add(strScrName & "CALLED", "H")
@@ -155,7 +155,7 @@ Partial Public Class UL_OTSDetail_Add
             ElseIf ToolTxt.Value.Trim = "U" Then
                 If Not blnFrmShowMsg Then
                     'Call to audit for Unauthorised.
-                    objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
+                    objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
                 End If
                 If FnRtnColValue("evOprtnTag") = "V" Then
                     Session.Add(strScrName & "CALLED", "U")
@@ -194,7 +194,7 @@ Partial Public Class UL_OTSDetail_Add
             strGetItVal = Request.Form.Item("txtGetIt").ToUpper
             ColValues = New Collection
             'Calling Getit common functionality
-            strMode = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 2)
+            strMode = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             ColValues = objUIFunctions.FnGetItCommon(strGetItVal, strMode, Session("evUsrId"), Session("evJobRole"))
             ' Nothing means no screen matched. Focus goes back to the search box and nothing else
             ' changes.

@@ -21,10 +21,10 @@ Partial Public Class UL_OTSDetail_Add : Inherits System.Web.UI.Page
     Function FnShowNonKeyFlds(ByVal ShwNonKeyflds As Boolean, Optional ByVal IsSetFocus As Boolean = True)
         Try
             If IsChildPage = True Then
-                FnEnableParentFrmCtls(0)
-                FnEnableParentFrmSubCtls(0)
-                FnEnableParentFrmKeyCtls(0)
-                FnEnableParentFrmSubKeyCtls(0)
+                FnEnableParentFrmCtls(False)
+                FnEnableParentFrmSubCtls(False)
+                FnEnableParentFrmKeyCtls(False)
+                FnEnableParentFrmSubKeyCtls(False)
             Else
                 FnEnableParentFrmCtls(ShwNonKeyflds)
                 FnEnableParentFrmSubCtls(ShwNonKeyflds)

@@ -27,8 +27,8 @@ Partial Public Class UL_OTSDetail_Add
             ' Positions 1 to 4 of the hidden query value are module, page, module page and ACR.
             ' They are copied unchanged into the handoff URL, in the parameters MID, SCR, MPT and
             ' ACR.
-            StrForModule = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            StrForPage = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            StrForModule = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
+            StrForPage = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             StrForModPage = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
             StrForAcr = FnRetPageHdnVal(HdnPageQryStrVal.Value, 4)
             Select Case Action
@@ -36,7 +36,7 @@ Partial Public Class UL_OTSDetail_Add
                     ' When blnFrmShowMsg is True, no audit row is written, for this action or any
                     ' other. The date is formatted from Now.Date, so the time of day is never
                     ' logged.
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Draft")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Draft")
                     'Action Processing For ComboBoxes Except Authorization
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         ' The session key is the page value plus "CALLED", and it holds the action
@@ -65,12 +65,12 @@ Partial Public Class UL_OTSDetail_Add
                 ' View has no view-mode handoff. It always runs on this page, whatever the current
                 ' tag is.
                 Case "V"    'View 
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "View")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "View")
                     FnChangeColValues("evOprtnTag", Action)
                     ProcMainPgOpenAction()
 
                 Case "D"    'Delete
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Delete")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Delete")
                     'Action Processing For ComboBoxes Except Authorization
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "D")
@@ -88,7 +88,7 @@ Partial Public Class UL_OTSDetail_Add
                     End If
 
                 Case "N"    'Add
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Add")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Add")
                     'Action Processing For ComboBoxes Except Authorization
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "N")
@@ -107,7 +107,7 @@ Partial Public Class UL_OTSDetail_Add
 
 
                 Case "M"    'Modify
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Modify")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Modify")
                     'Action Processing For ComboBoxes Except Authorization
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "M")
@@ -129,7 +129,7 @@ Partial Public Class UL_OTSDetail_Add
                 ' is stored in the session, but no redirect happens, and control falls through to
                 ' the child branch below.
                 Case "Z"    'Cancel
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Cancel")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Cancel")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "Z")
                         FnChangeColValues("evOprtnTag", Action)
@@ -159,7 +159,7 @@ Partial Public Class UL_OTSDetail_Add
 
 
                 Case "C"    'Confirm
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Confirm")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Confirm")
                     'Action Processing For ComboBoxes Except Authorization
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "C")
@@ -177,7 +177,7 @@ Partial Public Class UL_OTSDetail_Add
                     End If
 
                 Case "A"    'Approval
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Approval")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Approval")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "A")
                         FnChangeColValues("evOprtnTag", Action)
@@ -194,7 +194,7 @@ Partial Public Class UL_OTSDetail_Add
                     End If
 
                 Case "R"    'Reject
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Reject")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Reject")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "R")
                         FnChangeColValues("evOprtnTag", Action)
@@ -212,7 +212,7 @@ Partial Public Class UL_OTSDetail_Add
                 ' Outside view mode, Clear All does not change the tag. ProcClearAction runs with
                 ' whatever tag was there before.
                 Case "L"    'Clear All
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Clear")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Clear")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "L")
                         FnChangeColValues("evOprtnTag", Action)
@@ -229,7 +229,7 @@ Partial Public Class UL_OTSDetail_Add
 
                 ' Print has no view-mode handoff. It runs on this page in every mode.
                 Case "P"    'Print
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Print")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Print")
                     ' The tag is "P" only while ProcPrintAction runs. Afterwards it is set back to
                     ' the character saved in ViewState.
                     FnChangeColValues("evOprtnTag", Action)
@@ -237,7 +237,7 @@ Partial Public Class UL_OTSDetail_Add
                     FnChangeColValues("evOprtnTag", ViewState("PreTBAction"))
 
                 Case "H"    'History
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "History")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "History")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "H")
                         FnChangeColValues("evOprtnTag", Action)
@@ -254,7 +254,7 @@ Partial Public Class UL_OTSDetail_Add
                     End If
 
                 Case "G"    'get Draft
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetDraft")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "GetDraft")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "G")
                         FnChangeColValues("evOprtnTag", Action)
@@ -271,7 +271,7 @@ Partial Public Class UL_OTSDetail_Add
                     End If
 
                 Case "U"    'get UnAuthorised
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "GetUnauthorised")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "U")
                         FnChangeColValues("evOprtnTag", Action)
@@ -288,7 +288,7 @@ Partial Public Class UL_OTSDetail_Add
                     End If
 
                 Case "E"    'Execute
-                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat), "Execute")
+                    If Not blnFrmShowMsg Then objAudTrl.FnCallFrmUIInsertAudit(Session("UNQID"), "Screen", Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Format(Now.Date, Global_asax.DateFormat), "Execute")
                     If FnRtnColValue("evOprtnTag") = "V" Then    'View Mode Validation
                         Session.Add(StrForPage + "CALLED", "E")
                         FnChangeColValues("evOprtnTag", Action)

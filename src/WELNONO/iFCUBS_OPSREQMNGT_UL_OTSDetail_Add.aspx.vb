@@ -33,11 +33,11 @@ Partial Public Class UL_OTSDetail_Add
             ColnEntVar(3).Add("evLogTime", "NAME")
 
             ColnEntVar(4) = New Collection
-            ColnEntVar(4).Add(FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), "INNERTEXT")
+            ColnEntVar(4).Add(FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), "INNERTEXT")
             ColnEntVar(4).Add("evMnuId", "NAME")
 
             ColnEntVar(5) = New Collection
-            ColnEntVar(5).Add(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2), "INNERTEXT")
+            ColnEntVar(5).Add(FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID), "INNERTEXT")
             ColnEntVar(5).Add("evScrId", "NAME")
 
             ColnEntVar(6) = New Collection
@@ -133,7 +133,7 @@ Partial Public Class UL_OTSDetail_Add
         Dim strMenutype As String
         Dim StrScript As String
         Try
-            DsMnuDetl = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
+            DsMnuDetl = ObjOmMgr.FnGetUpMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Session("evUsrId"), Session("evJobRole"))
             If DsMnuDetl.Tables.Count > 0 AndAlso DsMnuDetl.Tables(0).Rows.Count > 0 Then
                 With DsMnuDetl.Tables(0).Rows(0)
                     MnuPath = HdnPageQryStrVal.Value
@@ -146,7 +146,7 @@ Partial Public Class UL_OTSDetail_Add
                     If strMenutype = "M" Then
                         StrMnuPath = StrMnuName
                     Else
-                        StrMnuPath = StrMnuName & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+                        StrMnuPath = StrMnuName & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                     End If
                     HdnPageQryStrVal.Value = MnuPath
                 End With
@@ -165,7 +165,7 @@ Partial Public Class UL_OTSDetail_Add
         Dim strMenutype As String
         Dim StrScript As String
         Try
-            DsMnuDetl = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Session("evUsrId"), Session("evJobRole"))
+            DsMnuDetl = ObjOmMgr.FnGetTopMenuDetl(FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) + Session("evUsrId") + Now.TimeOfDay.ToString, FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName), Session("evUsrId"), Session("evJobRole"))
             If DsMnuDetl.Tables.Count > 0 AndAlso DsMnuDetl.Tables(0).Rows.Count > 0 Then
                 With DsMnuDetl.Tables(0).Rows(0)
                     MnuPath = HdnPageQryStrVal.Value
@@ -178,7 +178,7 @@ Partial Public Class UL_OTSDetail_Add
                     If strMenutype = "M" Then
                         StrMnuPath = StrMnuName
                     Else
-                        StrMnuPath = StrMnuName & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 1) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 2) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
+                        StrMnuPath = StrMnuName & "?ACR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 4) & "&MID=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName) & "&SCR=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) & "&MPT=" & FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
                     End If
                     HdnPageQryStrVal.Value = MnuPath
                 End With
@@ -192,7 +192,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub AsgnEntColintoStorage()
         Try
             Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             If (Session(strHash + "EntColl") Is Nothing) Then
                 Session.Add(strHash + "EntColl", ColnEntVar)
             Else
@@ -205,7 +205,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub GetEntColFrmStorage()
         Try
             Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             If (Session(strHash + "EntColl") IsNot Nothing) Then
                 ColnEntVar = Session.Item(strHash + "EntColl")
             Else
@@ -218,7 +218,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub AsgnDsfldsintoSession()
         Try
             Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
 
             '///Session Variable of DsFlds Added
             If (Session(strHash + "Dsflds") Is Nothing) Then
@@ -233,7 +233,7 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub GetDsfldsFrmSession()
         Try
             Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
 
             '///Session Variable of DsFlds Retrieved
             If (Session(strHash + "Dsflds") IsNot Nothing) Then
@@ -272,8 +272,8 @@ Partial Public Class UL_OTSDetail_Add
     Private Sub ProcAsgnEntValues()
         Try
             '********* Page Query String Hidden Fields Copy to Page Hidden Fields *******
-            HdnMenuID.Value = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
-            HdnScreenID.Value = FnRetPageHdnVal(HdnPageQryStrVal.Value, 2)
+            HdnMenuID.Value = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
+            HdnScreenID.Value = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
 
             '*********** Menu Name Display With Menu Trail ***
             tdMenuPath.InnerText = FnRetPageHdnVal(HdnPageQryStrVal.Value, 3)
