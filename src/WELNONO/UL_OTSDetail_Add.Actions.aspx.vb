@@ -85,12 +85,12 @@ Partial Public Class UL_OTSDetail_Add
     End Sub
     Private Sub ProcEditAction()
         Try
-            Dim strSqlQueryString As Object
+            Dim strRtnVal As Object
             ' FnRetValues returns "-1" on success. Any other value shows the message page for the
             ' current toolbar action and leaves the form unchanged.
-            strSqlQueryString = FnRetValues()
+            strRtnVal = FnRetValues()
 
-            If strSqlQueryString <> "-1" Then
+            If strRtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else
@@ -121,9 +121,9 @@ Partial Public Class UL_OTSDetail_Add
     End Sub
     Private Sub ProcAddAction()
         Try
-            Dim strSqlQueryString As Object
-            strSqlQueryString = FnRetValues()
-            If strSqlQueryString <> "-1" Then
+            Dim strRtnVal As Object
+            strRtnVal = FnRetValues()
+            If strRtnVal <> "-1" Then
                 FnShowMsgPage(ToolTxt.Value.Trim, False)
                 Exit Sub
             Else

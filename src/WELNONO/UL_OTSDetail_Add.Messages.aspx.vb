@@ -79,8 +79,8 @@ Partial Public Class UL_OTSDetail_Add
     '-------------------------------------------------------------------------------------------------
     Private Function FnGHUToolBarAction(ByVal Action As String, Optional ByVal blnFrmShowMsg As Boolean = False)
         Try
-            Dim strAccRights, strMode, strMenuPath, strScrArr, strScrName As String
-            strMode = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
+            Dim strAccRights, strMnuId, strMenuPath, strUrl, strScrName As String
+            strMnuId = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
             strScrName = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             strMenuPath = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 3)
             strAccRights = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, 4)
@@ -105,13 +105,13 @@ Partial Public Class UL_OTSDetail_Add
                     Call AsgnDsfldsintoSession()
                     'Checking for the Child Page and incase of Child page we are adding CHILD=YES in Query string.
                     If IsChildPage Then
-                        strScrArr = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMode & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType & "&CHILD=YES"
+                        strUrl = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMnuId & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType & "&CHILD=YES"
                         ' Redirect with False does not end the response, so the rest of the page
                         ' lifecycle still runs.
-                        Response.Redirect(strScrArr, False)
+                        Response.Redirect(strUrl, False)
                     Else
-                        strScrArr = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMode & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType
-                        Response.Redirect(strScrArr, False)
+                        strUrl = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMnuId & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType
+                        Response.Redirect(strUrl, False)
                     End If
 
                 Else
@@ -137,11 +137,11 @@ Partial Public Class UL_OTSDetail_Add
                     Call AsgnDsfldsintoSession()
                     'Checking for the Child Page and incase of Child page we are adding CHILD=YES in Query string.
                     If IsChildPage Then
-                        strScrArr = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMode & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType & "&CHILD=YES"
-                        Response.Redirect(strScrArr, False)
+                        strUrl = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMnuId & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType & "&CHILD=YES"
+                        Response.Redirect(strUrl, False)
                     Else
-                        strScrArr = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMode & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType
-                        Response.Redirect(strScrArr, False)
+                        strUrl = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMnuId & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType
+                        Response.Redirect(strUrl, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "H")
@@ -166,11 +166,11 @@ Partial Public Class UL_OTSDetail_Add
                     Call AsgnDsfldsintoSession()
                     'Checking for the Child Page and incase of Child page we are adding CHILD=YES in Query string.
                     If IsChildPage Then
-                        strScrArr = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMode & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType & "&CHILD=YES"
-                        Response.Redirect(strScrArr, False)
+                        strUrl = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMnuId & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType & "&CHILD=YES"
+                        Response.Redirect(strUrl, False)
                     Else
-                        strScrArr = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMode & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType
-                        Response.Redirect(strScrArr, False)
+                        strUrl = StrAddPageName & "?ACR=" & strAccRights & "&MID=" & strMnuId & "&SCR=" & strScrName & "&MPT=" & strMenuPath & "&SCRTYP=" & StrScrType
+                        Response.Redirect(strUrl, False)
                     End If
                 Else
                     FnChangeColValues("evOprtnTag", "U")
@@ -187,15 +187,15 @@ Partial Public Class UL_OTSDetail_Add
     End Function
     Private Function FnGetIt()
         Try
-            Dim strGetItVal, strMode As String
+            Dim strGetItVal, strScrId As String
             Dim ColValues As Collection
             Dim PrevScreenName As String
             ' The quick-search code is matched in upper case.
             strGetItVal = Request.Form.Item("txtGetIt").ToUpper
             ColValues = New Collection
             'Calling Getit common functionality
-            strMode = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
-            ColValues = objUIFunctions.FnGetItCommon(strGetItVal, strMode, Session("evUsrId"), Session("evJobRole"))
+            strScrId = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
+            ColValues = objUIFunctions.FnGetItCommon(strGetItVal, strScrId, Session("evUsrId"), Session("evJobRole"))
             ' Nothing means no screen matched. Focus goes back to the search box and nothing else
             ' changes.
             If IsNothing(ColValues) Then

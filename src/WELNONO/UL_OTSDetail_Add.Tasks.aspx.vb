@@ -196,7 +196,7 @@ Partial Public Class UL_OTSDetail_Add : Inherits System.Web.UI.Page
                 If FnName <> "" Then
                     StrRtnScript += FnName + "('" & StrScrTaskArray(i) & "');"
                 Else
-                    FnExeCuteServerTasks(StrScrTaskArray(i))
+                    FnExecuteServerTasks(StrScrTaskArray(i))
                 End If
             Next i
 
@@ -336,7 +336,7 @@ Partial Public Class UL_OTSDetail_Add : Inherits System.Web.UI.Page
         End Try
     End Function
 
-    Private Function FnExeCuteServerTasks(ByVal TaskName As String)
+    Private Function FnExecuteServerTasks(ByVal TaskName As String)
 
 
     End Function

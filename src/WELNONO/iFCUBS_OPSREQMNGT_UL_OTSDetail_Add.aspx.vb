@@ -191,12 +191,12 @@ Partial Public Class UL_OTSDetail_Add
     End Sub
     Private Sub AsgnEntColintoStorage()
         Try
-            Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
-            If (Session(strHash + "EntColl") Is Nothing) Then
-                Session.Add(strHash + "EntColl", ColnEntVar)
+            Dim strScrId As String
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
+            If (Session(strScrId + "EntColl") Is Nothing) Then
+                Session.Add(strScrId + "EntColl", ColnEntVar)
             Else
-                Session.Item(strHash + "EntColl") = ColnEntVar
+                Session.Item(strScrId + "EntColl") = ColnEntVar
             End If
         Catch
             Throw
@@ -204,10 +204,10 @@ Partial Public Class UL_OTSDetail_Add
     End Sub
     Private Sub GetEntColFrmStorage()
         Try
-            Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
-            If (Session(strHash + "EntColl") IsNot Nothing) Then
-                ColnEntVar = Session.Item(strHash + "EntColl")
+            Dim strScrId As String
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
+            If (Session(strScrId + "EntColl") IsNot Nothing) Then
+                ColnEntVar = Session.Item(strScrId + "EntColl")
             Else
                 procInitEntVar()
             End If
@@ -217,14 +217,14 @@ Partial Public Class UL_OTSDetail_Add
     End Sub
     Private Sub AsgnDsfldsintoSession()
         Try
-            Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
+            Dim strScrId As String
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
 
             '///Session Variable of DsFlds Added
-            If (Session(strHash + "Dsflds") Is Nothing) Then
-                Session.Add(strHash + "Dsflds", dsFlds)
+            If (Session(strScrId + "Dsflds") Is Nothing) Then
+                Session.Add(strScrId + "Dsflds", dsFlds)
             Else
-                Session.Item(strHash + "Dsflds") = dsFlds
+                Session.Item(strScrId + "Dsflds") = dsFlds
             End If
         Catch
             Throw
@@ -232,12 +232,12 @@ Partial Public Class UL_OTSDetail_Add
     End Sub
     Private Sub GetDsfldsFrmSession()
         Try
-            Dim strHash As String
-            strHash = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
+            Dim strScrId As String
+            strScrId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
 
             '///Session Variable of DsFlds Retrieved
-            If (Session(strHash + "Dsflds") IsNot Nothing) Then
-                dsFlds = Session.Item(strHash + "Dsflds")
+            If (Session(strScrId + "Dsflds") IsNot Nothing) Then
+                dsFlds = Session.Item(strScrId + "Dsflds")
             End If
 
         Catch
