@@ -40,9 +40,7 @@ namespace ARC {
         public static Form SetDisposingLog(Form mainForm) {
             // Only child controls that are themselves Forms get the dispose log; the passed form
             // is returned so the call can wrap a constructor.
-            foreach (var c in mainForm.Controls) {
-                var ctrl = (Control)c;
-
+            foreach (Control ctrl in mainForm.Controls) {
                 if (ctrl is Form)
                     ctrl.Disposed += (s, e) => { Console.WriteLine($@"[sys] Disposed: {ctrl.Name}"); };
             }

@@ -16,12 +16,11 @@ namespace ARC.Workers {
         public static string newstring(string St, string start, string end) {
             // The start marker is found by its first occurrence and the end marker by its last.
             // For example, "abXcdYef" with "X" and "Y" gives "cd".
-            int str = St.IndexOf(start) + start.Length;
-            int end2 = St.LastIndexOf(end);
+            int from = St.IndexOf(start) + start.Length;
+            int to = St.LastIndexOf(end);
             // If the end marker comes before the start marker, the length is negative and
             // Substring throws.
-            string newStr = St.Substring(str, end2 - str);
-            return newStr;
+            return St.Substring(from, to - from);
         }
 
         /// <summary>
@@ -29,11 +28,11 @@ namespace ARC.Workers {
         /// </summary>
         /// <param name="Hex">Hex string</param>
         public static byte[] HexStringToByteArray(string Hex) {
-            byte[] hexlizedColorBytes = new byte[Hex.Length / 2];
+            byte[] bytes = new byte[Hex.Length / 2];
 
             // Indexed by character minus '0'. The seven zero entries cover ':' to '@', which lie
             // between '9' and 'A'.
-            int[] hexidici =
+            int[] hexDigitValues =
                 {
                     // 0   1   2   3   4   5   6   7   8   9
                     0x0, 0x1, 0x2, 0x3, 0x4, 0x5, 0x6, 0x7, 0x8, 0x9,
@@ -45,10 +44,10 @@ namespace ARC.Workers {
             for (int Iteration = 0, Start = 0; Start < Hex.Length; Start += 2, Iteration++) {
                 // Lowercase digits are upper-cased first. For example, "1f" gives 0x1F, which is
                 // 31. Odd lengths or characters past 'F' throw IndexOutOfRangeException.
-                hexlizedColorBytes[Iteration]
-                    = (byte)((hexidici[char.ToUpper(Hex[Start + 0]) - '0'] << 4) | hexidici[char.ToUpper(Hex[Start + 1]) - '0']);
+                bytes[Iteration]
+                    = (byte)((hexDigitValues[char.ToUpper(Hex[Start + 0]) - '0'] << 4) | hexDigitValues[char.ToUpper(Hex[Start + 1]) - '0']);
             }
-            return hexlizedColorBytes;
+            return bytes;
         }
     }
 }

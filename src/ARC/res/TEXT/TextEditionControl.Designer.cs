@@ -127,7 +127,7 @@ namespace ARC.res.TEXT {
       ButtonZoomM.TabIndex = 5;
       ButtonZoomM.Text = "➖";
       ButtonZoomM.UseVisualStyleBackColor = false;
-      ButtonZoomM.Click += ButtomZoomMinus_Click;
+      ButtonZoomM.Click += ButtonZoomMinus_Click;
       // 
       // ButtonReplace
       // 

@@ -26,28 +26,28 @@ namespace ARC.res.TEXT {
     /// </summary>
     private void FindText(string check) {
       string txt = GetText();
-      var gui = ProgressionForm.Instance("Please wait.", string.Format("Finding matches on {0}", txt.Length));
-      // cond holds the start offset of each match within the text taken above.
-      int[] cond = txt.Find(check);
+      var progress = ProgressionForm.Instance("Please wait.", string.Format("Finding matches on {0}", txt.Length));
+      // matches holds the start offset of each match within the text taken above.
+      int[] matches = txt.Find(check);
       Thread t = new Thread(() => {
         try {
           int done = 0;
-          foreach (var index in cond) {
-            string objSub = txt.Substring(index);
+          foreach (var index in matches) {
+            string rest = txt.Substring(index);
             // The highlight runs to the next space, so it spans the rest of the word, which can be
             // longer than check.
-            int lgnt = objSub.Split(' ').First().Length;
+            int length = rest.Split(' ').First().Length;
 
             // Selection and colouring must run on the UI thread, since the RichTextBox belongs to
             // it.
             FuiEditor.MainThread.Invoke(this, () => {
-              InputTextBox.Select(index, lgnt);
+              InputTextBox.Select(index, length);
               InputTextBox.SelectionColor = FoundCheckColor;
               // Moving the selection to one character keeps the last match from staying selected.
               InputTextBox.Select(0, 1);
             });
             done++;
-            FuiEditor.MainThread.Invoke(gui, () => gui.Refresh(done, cond.Length, "Please wait.", string.Format("Finding matches... {0}/{1}", done, cond.Length)));
+            FuiEditor.MainThread.Invoke(progress, () => progress.Refresh(done, matches.Length, "Please wait.", string.Format("Finding matches... {0}/{1}", done, matches.Length)));
           }
         } catch (Exception x) {
           MessageBox.Show(x.ToInfo(), "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -60,7 +60,7 @@ namespace ARC.res.TEXT {
       t.Start();
       // Shown while the worker may still be running, so the count appears before the highlighting
       // finishes.
-      MessageBox.Show($"{cond.Length} coincidences.", "Match result.", MessageBoxButtons.OK);
+      MessageBox.Show($"{matches.Length} coincidences.", "Match result.", MessageBoxButtons.OK);
     }
     private Font GetFont() => InputTextBox.Font;
     private string GetText() => InputTextBox.Text;
@@ -69,16 +69,16 @@ namespace ARC.res.TEXT {
       Font f = GetFont();
       // The step is added in points, so at 8.25pt a 0.3 increment gives 8.55pt. A step that
       // would take the size to zero or below leaves the font as it is.
-      float tt = f.SizeInPoints + (float)plus;
-      if (tt <= 0) return;
-      InputTextBox.Font = new Font(f.FontFamily, tt, f.Style);
+      float size = f.SizeInPoints + (float)plus;
+      if (size <= 0) return;
+      InputTextBox.Font = new Font(f.FontFamily, size, f.Style);
       f.Dispose();
     }
     private void ButtonZoom_Click(object sender, EventArgs e) {
       PlusFont(FontChangeIncrement);
     }
 
-    private void ButtomZoomMinus_Click(object sender, EventArgs e) {
+    private void ButtonZoomMinus_Click(object sender, EventArgs e) {
       PlusFont(-FontChangeIncrement);
     }
 
@@ -104,10 +104,10 @@ namespace ARC.res.TEXT {
     private void InputTextBox_TextChanged(object sender, EventArgs e) {
       base.OnTextChanged(e);
       OnTextValueChanged?.Invoke(sender, GetText());
-      Guinfo();
+      UpdateInfo();
     }
 
-    private void Guinfo() {
+    private void UpdateInfo() {
       try {
         const string format = "Index:{0}, SelLength:{1}\r\nLength:{2}, B: {3}b";
         // The count is in bytes of the system default code page, so characters outside it may not
@@ -127,6 +127,6 @@ namespace ARC.res.TEXT {
       OnCloseRequested?.Invoke(sender, DialogResult.OK);
     }
 
-    private void InputTextBox_MouseMove(object sender, MouseEventArgs e) => Guinfo();
+    private void InputTextBox_MouseMove(object sender, MouseEventArgs e) => UpdateInfo();
   }
 }

@@ -32,7 +32,7 @@ namespace ARC.res.Workers {
             // written to the console and leaves it uninitialised.
             Task.Run(async () => {
                 Thread.Sleep(5);
-                _client.Log += _cli_Log;
+                _client.Log += _client_Log;
                 try {
                     await _client.LoginAsync(TokenType.Bot, botToken);
                     await _client.StartAsync();
@@ -50,7 +50,7 @@ namespace ARC.res.Workers {
             _client.Ready += _client_Ready;
         }
 
-        private Task _cli_Log(LogMessage arg) {
+        private Task _client_Log(LogMessage arg) {
             Console.WriteLine(arg.Message);
             return Task.CompletedTask;
         }
@@ -64,15 +64,15 @@ namespace ARC.res.Workers {
                 // GetGuild reads the client's cache, so it gives null before the client has
                 // reached Ready or for an unknown server, and the channel is then missing.
                 var guild = _client.GetGuild(_referencedTargetServerId);
-                var uch = guild?.GetChannel(_referencedUpdatesChannel);
-                if (uch != null) {
-                    if (uch.GetChannelType() == ChannelType.Text) {
-                        var mch = (uch as IMessageChannel);
+                var channel = guild?.GetChannel(_referencedUpdatesChannel);
+                if (channel != null) {
+                    if (channel.GetChannelType() == ChannelType.Text) {
+                        var messageChannel = channel as IMessageChannel;
                         // Asking for a limit of one message yields only the newest message.
-                        var upd = await mch.GetMessagesAsync(1).FlattenAsync();
-                        var data = upd.FirstOrDefault();
-                        if (data != null) {
-                            return data.CleanContent;
+                        var messages = await messageChannel.GetMessagesAsync(1).FlattenAsync();
+                        var latest = messages.FirstOrDefault();
+                        if (latest != null) {
+                            return latest.CleanContent;
                         } else {
                             return string.Empty;
                         }

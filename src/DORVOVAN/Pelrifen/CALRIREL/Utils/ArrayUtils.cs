@@ -1,5 +1,3 @@
-using System.Collections.Concurrent;
-
 namespace DORVOVAN.Pelrifen.CALRIREL.Utils
 {
     internal static class ArrayUtils
@@ -24,7 +22,7 @@ namespace DORVOVAN.Pelrifen.CALRIREL.Utils
             {
                 // Later occurrences overwrite earlier ones, so each byte keeps its rightmost
                 // shift. For pattern {1,2,3}, m=3: 1→3, 2→2, 3→1.
-                badChar[(int)pattern[j]] = m - j;
+                badChar[pattern[j]] = m - j;
             }
 
             // Perform the shifts
