@@ -331,7 +331,6 @@ Partial Public Class UL_OTSDetail_Add
                 StrMenuId = FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageName)
             End If
 
-            objSqlDs = New DataSet
             ' The first argument joins user id, screen id, today's date, two spaces and the time
             ' of day.
             objSqlDs = ObjOmMgr.FnGetChildMnuDetl(Session("evUsrId") + FnRetPageHdnVal(HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID) + Format(Date.Now.Date, Global_asax.DateFormat) + "  " + Now.TimeOfDay.ToString, StrToolTxt, Session("evUsrId"), StrMenuId, Session("evJobRole"))

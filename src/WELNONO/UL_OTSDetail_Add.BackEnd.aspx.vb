@@ -236,10 +236,8 @@ Partial Public Class UL_OTSDetail_Add
     End Function
 
     Private Function FnSplit(ByVal Value As String, ByVal Splitter As String) As String()
-        Dim arr As String()
         Try
-            arr = Split(Value, Splitter)
-            FnSplit = arr
+            FnSplit = Split(Value, Splitter)
         Catch
             Throw
         End Try
@@ -351,7 +349,6 @@ Partial Public Class UL_OTSDetail_Add
         Dim DcAttrMap As DataColumn
         Try
             If Trim(HdnCtlName) <> "" Then
-                dsAttrValues = New DataSet
                 dsAttrValues = objTdll.FnXMLToDS(HdnCtlName, "")
                 For Each DcAttrMap In dsAttrValues.Tables(0).Columns
                     DcAttrMap.ColumnMapping = MappingType.Element

@@ -192,7 +192,6 @@ Partial Public Class UL_OTSDetail_Add
             Dim PrevScreenName As String
             ' The quick-search code is matched in upper case.
             strGetItVal = Request.Form.Item("txtGetIt").ToUpper
-            ColValues = New Collection
             'Calling Getit common functionality
             strScrId = FnRetPageHdnVal(Me.HdnPageQryStrVal.Value, TTENUM.HdnPageQryStrVal.PageID)
             ColValues = objUIFunctions.FnGetItCommon(strGetItVal, strScrId, Session("evUsrId"), Session("evJobRole"))
