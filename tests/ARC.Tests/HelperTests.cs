@@ -9,7 +9,7 @@ namespace ARC.Tests
     public class HelperTests
     {
         [Fact]
-        public void A7_HelpersThatNothingElseCalls()
+        public void HelpersThatNothingElseCalls()
         {
             Assert.Equal("cd", SplitterClass.newstring("abXcdYef", "X", "Y"));
             Assert.Equal(new byte[] { 0x1F, 0xA0 }, SplitterClass.HexStringToByteArray("1fA0"));

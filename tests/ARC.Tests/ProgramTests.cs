@@ -14,7 +14,7 @@ namespace ARC.Tests
     public class ProgramTests
     {
         [Fact]
-        public void A1_MainFormIsIdleOpensArchivesAndClearsPresenceOnClose() => Ui.Run(() => {
+        public void MainFormIsIdleOpensArchivesAndClearsPresenceOnClose() => Ui.Run(() => {
             Ui.StartProgram();
             var form = new MainForm();
             form.Show();
@@ -31,7 +31,7 @@ namespace ARC.Tests
         });
 
         [Fact]
-        public void A2_EditorListsEntriesAndPresenceShowsNameAndSize() => Ui.Run(() => {
+        public void EditorListsEntriesAndPresenceShowsNameAndSize() => Ui.Run(() => {
             Ui.StartProgram();
             var file = Ui.SampleArchive();
             string changed = null;
@@ -48,14 +48,14 @@ namespace ARC.Tests
         });
 
         [Fact]
-        public void A3_MissingFileOpensNoWindow() => Ui.Run(() => {
+        public void MissingFileOpensNoWindow() => Ui.Run(() => {
             int before = Application.OpenForms.Count;
             Ui.StartProgram();
             Assert.Equal(before, Application.OpenForms.Count);
         });
 
         [Fact]
-        public void A4_EditedTextEntryIsSavedAndDiscardLeavesIt() => Ui.Run(() => {
+        public void EditedTextEntryIsSavedAndDiscardLeavesIt() => Ui.Run(() => {
             Ui.StartProgram();
             var file = Ui.SampleArchive();
             var editor = new MainArcEditor(file);
@@ -83,7 +83,7 @@ namespace ARC.Tests
         });
 
         [Fact]
-        public void A4_EmptyArchiveIsRefusedAndTheOldFileStays() => Ui.Run(() => {
+        public void EmptyArchiveIsRefusedAndTheOldFileStays() => Ui.Run(() => {
             Ui.StartProgram();
             var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".arc");
             File.WriteAllBytes(file, new byte[4]);
@@ -96,7 +96,7 @@ namespace ARC.Tests
         });
 
         [Fact]
-        public void A6_EveryHandlerUpdatesThePresence() => Ui.Run(() => {
+        public void EveryHandlerUpdatesThePresence() => Ui.Run(() => {
             Ui.StartProgram();
             Assert.Equal(ArcResources.appDefaultStateString, Ui.State);
             Assert.Equal(ArcResources.appDefaultDetails, Program.RichPresence.Client.CurrentPresence.Details);

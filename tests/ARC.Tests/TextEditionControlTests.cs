@@ -24,7 +24,7 @@ namespace ARC.Tests
         }
 
         [Fact]
-        public void A5_FindCountsAndColoursEveryMatch() => Ui.Run(() => {
+        public void FindCountsAndColoursEveryMatch() => Ui.Run(() => {
             var (form, editor, box) = Editor("foo bar foobaz foo");
             string count = null;
             Ui.Answer(Get<Button>(editor, "ButtonFind").PerformClick,
@@ -40,7 +40,7 @@ namespace ARC.Tests
         });
 
         [Fact]
-        public void A5_EmptyOrCancelledFindDoesNothing() => Ui.Run(() => {
+        public void EmptyOrCancelledFindDoesNothing() => Ui.Run(() => {
             var (form, editor, box) = Editor("foo");
             Ui.Answer(Get<Button>(editor, "ButtonFind").PerformClick, ask => ((ValueForm)ask).ButtonOk.PerformClick());
             Ui.Answer(Get<Button>(editor, "ButtonFind").PerformClick,
@@ -49,7 +49,7 @@ namespace ARC.Tests
         });
 
         [Fact]
-        public void A5_ReplaceZoomInsertInfoSaveAndDiscard() => Ui.Run(() => {
+        public void ReplaceZoomInsertInfoSaveAndDiscard() => Ui.Run(() => {
             var (form, editor, box) = Editor("a cat and a cat");
             Ui.Answer(Get<Button>(editor, "ButtonReplace").PerformClick, dialog => {
                 var replace = (TextReplacementForm)dialog;

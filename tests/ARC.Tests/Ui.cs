@@ -72,11 +72,16 @@ namespace ARC.Tests
         }
 
         /// <summary>
-        /// Program.Main with a file that does not exist: handlers set up, no window.
+        /// Program.Main with a file that does not exist: handlers set up, no window. The events
+        /// lose the handlers of earlier starts first, as in a new process.
         /// </summary>
-        public static void StartProgram() =>
+        public static void StartProgram()
+        {
+            foreach (var field in typeof(Classes.AppEvents).GetFields(BindingFlags.NonPublic | BindingFlags.Static))
+                if (typeof(Delegate).IsAssignableFrom(field.FieldType)) field.SetValue(null, null);
             typeof(Program).GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static)
                 .Invoke(null, new object[] { new[] { Path.Combine(Path.GetTempPath(), "missing-" + Guid.NewGuid() + ".arc") } });
+        }
 
         public static string State => Program.RichPresence.Client.CurrentPresence?.State;
 

@@ -10,7 +10,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W3_ModifyConfirmKeepsTypedTextAndShowsTheStatus()
+    Public Sub ModifyConfirmKeepsTypedTextAndShowsTheStatus()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.AddRecord("A0003", "1000")
         b.Fetch("A0003", "M")
@@ -28,7 +28,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W4_TheOtherUserApprovesAndTheMakerIsRefused()
+    Public Sub TheOtherUserApprovesAndTheMakerIsRefused()
         Dim Maker As Browser = Browser.OpenScreen(Site, "MAKER1")
         Maker.AddRecord("A0004", "1000")
         Maker.Fetch("A0004", "U")
@@ -46,7 +46,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W4_RejectDropsANewRecordAndRestoresAChangedOne()
+    Public Sub RejectDropsANewRecordAndRestoresAChangedOne()
         Dim Maker As Browser = Browser.OpenScreen(Site, "MAKER1")
         Dim Checker As Browser = Browser.OpenScreen(Site, "CHECKER1")
         Maker.AddRecord("A0005", "1000")
@@ -72,7 +72,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W5_DeleteRemovesTheRecord()
+    Public Sub DeleteRemovesTheRecord()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.AddRecord("A0007", "1000")
         b.Fetch("A0007", "D")
@@ -83,7 +83,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W6_DraftIsKeptApartAndComesBack()
+    Public Sub DraftIsKeptApartAndComesBack()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.SetKeys("B001", "P01", "A0008")
         b.Toolbar("N")
@@ -104,7 +104,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W7_HistoryShowsTheAuthorisedVersionAndUnauthorisedThePendingOne()
+    Public Sub HistoryShowsTheAuthorisedVersionAndUnauthorisedThePendingOne()
         Dim Maker As Browser = Browser.OpenScreen(Site, "MAKER1")
         Maker.AddRecord("A0009", "1000")
         Maker.Fetch("A0009", "H")
@@ -127,7 +127,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W8_ViewOpensTheViewPageReadOnly()
+    Public Sub ViewOpensTheViewPageReadOnly()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.AddRecord("A0010", "1500", "to view")
         b.Fetch("A0010", "V")
@@ -139,7 +139,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W9_PrintOpensTheReportOfTheRecord()
+    Public Sub PrintOpensTheReportOfTheRecord()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.SetKeys("B001", "P01", "A0001")
         b.Toolbar("N")
@@ -155,7 +155,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W10_ExecuteReloadsTheRecordWithoutAMessage()
+    Public Sub ExecuteReloadsTheRecordWithoutAMessage()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.AddRecord("A0011", "1100")
         b.Fetch("A0011", "M")
@@ -166,7 +166,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W11_ClearAllEmptiesTheDetailsAndCancelTheKeysToo()
+    Public Sub ClearAllEmptiesTheDetailsAndCancelTheKeysToo()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.SetKeys("B001", "P01", "A0001")
         b.Toolbar("N")
@@ -183,7 +183,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W12_IRAnalysisAddsTheDuesAndTheHiddenButtonFillsTheNames()
+    Public Sub IRAnalysisAddsTheDuesAndTheHiddenButtonFillsTheNames()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.SetKeys("B001", "P01", "A0001")
         b.Toolbar("N")
@@ -199,7 +199,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W13_GetItOpensTheScreenInModifyAndAnUnknownCodeStays()
+    Public Sub GetItOpensTheScreenInModifyAndAnUnknownCodeStays()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.AddRecord("A0012", "1200")
         b.Toolbar("Z")
@@ -215,7 +215,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W14_CloseAndParentGoToTheMenu()
+    Public Sub CloseAndParentGoToTheMenu()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         Assert.DoesNotContain("id=""BtnParent""", b.Html)
         b.Post("BtnClose")
@@ -232,7 +232,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub W15_WaiverAboveOutstandingAsksAndOnlyYesSaves()
+    Public Sub WaiverAboveOutstandingAsksAndOnlyYesSaves()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         For Each Answer As String In {"N", "Y"}
             b.Toolbar("Z")

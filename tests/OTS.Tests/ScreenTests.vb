@@ -7,7 +7,7 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Public Sub W1_SignedInScreenShowsHeaderCaptionsStatusListAndCancelState()
+    Public Sub SignedInScreenShowsHeaderCaptionsStatusListAndCancelState()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         Assert.Equal("Example Bank-Main Branch", b.Value("tdBankName"))
         Assert.Equal("MAKER1[MAKER]", b.Value("sbUsrPnl"))
@@ -20,7 +20,7 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Public Sub W1_WithoutSignInOnlyTheLoginRedirect()
+    Public Sub WithoutSignInOnlyTheLoginRedirect()
         Dim b As New Browser(Site, "")
         b.Open("/WELNONO/UL_OTSDetail_Add.aspx?MID=M11&SCR=OTSD01")
         Assert.Contains("FnLinkUp('/UI_login.aspx')", b.Html)
@@ -28,7 +28,7 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Public Sub W1_RoleWithoutRightsIsRefusedThenGoesBackToTheMenu()
+    Public Sub RoleWithoutRightsIsRefusedThenGoesBackToTheMenu()
         Dim b As New Browser(Site, "TELLER1")
         b.Open("/WELNONO/UL_OTSDetail_Add.aspx?ACR=&MID=M11&SCR=OTSD01&MPT=OTS&SCRTYP=S")
         Assert.Equal("You have no rights to open this screen", b.Message)
@@ -37,7 +37,7 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Public Sub W2_AddFillsTheAccountThenConfirmSavesAndModifyShowsIt()
+    Public Sub AddFillsTheAccountThenConfirmSavesAndModifyShowsIt()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.SetKeys("B001", "P01", "A0002")
         b.Toolbar("N")
@@ -65,7 +65,7 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Public Sub W2_UnknownAccountIsRefusedAndThePageStays()
+    Public Sub UnknownAccountIsRefusedAndThePageStays()
         Dim b As Browser = Browser.OpenScreen(Site, "MAKER1")
         b.SetKeys("B001", "P01", "NOPE")
         b.Toolbar("N")
